@@ -17,6 +17,23 @@ namespace MyControls
         /// </summary>
         public static readonly Telerik.Windows.RoutedEvent PressedEvent = Telerik.Windows.EventManager.RegisterRoutedEvent("Pressed", Telerik.Windows.RoutingStrategy.Bubble, typeof(System.Windows.RoutedEventHandler), typeof(MyButton));
 
+        /// <summary>
+        /// Raised on every click, before PreviewPressed.
+        /// </summary>
+        public static readonly Telerik.Windows.RoutedEvent TapEvent = Telerik.Windows.EventManager.RegisterRoutedEvent("Tap", Telerik.Windows.RoutingStrategy.Bubble, typeof(RadRoutedEventHandler), typeof(MyButton));
+
+        public event RadRoutedEventHandler Tap
+        {
+            add
+            {
+                DependencyObjectExtensions.AddHandler(this, TapEvent, value);
+            }
+            remove
+            {
+                DependencyObjectExtensions.RemoveHandler(this, TapEvent, value);
+            }
+        }
+
         public event System.Windows.RoutedEventHandler Pressed
         {
             add
@@ -43,6 +60,7 @@ namespace MyControls
 
         protected override void OnClick()
         {
+            DependencyObjectExtensions.RaiseEvent(this, new RadRoutedEventArgs(TapEvent, this));
             RadRoutedEventArgs args = new RadRoutedEventArgs(PreviewPressedEvent, this);
             DependencyObjectExtensions.RaiseEvent(this, args);
             // Any tunnel listener that sets Handled cancels the press: base.OnClick (the Click

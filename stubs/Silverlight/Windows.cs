@@ -1,5 +1,4 @@
-// Stand-in for the Silverlight plug-in's runtime classes: only the members that this project's files, XAML, host and
-// tests use. It draws nothing; XAML is read by Portable.Xaml.
+// Stand-in for the Silverlight plug-in's runtime classes: only what this project uses. It draws nothing.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -28,7 +27,7 @@ namespace System.Windows
 
         protected virtual void OnMouseLeftButtonDown(MouseButtonEventArgs e) => MouseLeftButtonDown?.Invoke(this, e);
 
-        // The host's left-button press: it goes to this element, then up its Parent chain, until a handler sets Handled.
+        // The press goes up the Parent chain until a handler sets Handled.
         public void PressLeftButton()
         {
             var e = new MouseButtonEventArgs();
@@ -45,15 +44,13 @@ namespace System.Windows
         public string Name { get; set; }
         public object Tag { get; set; }
         public DependencyObject Parent { get; private set; }
-        public HorizontalAlignment HorizontalAlignment { get; set; }
-        public VerticalAlignment VerticalAlignment { get; set; }
+        public object HorizontalAlignment { get; set; }
+        public object VerticalAlignment { get; set; }
 
         internal virtual IEnumerable Held => Array.Empty<object>();
 
-        public object FindName(string name) =>
-            Name == name ? this : Held.OfType<FrameworkElement>().Select(e => e.FindName(name)).FirstOrDefault(e => e != null);
+        public object FindName(string name) => Name == name ? this : Held.OfType<FrameworkElement>().Select(e => e.FindName(name)).FirstOrDefault(e => e != null);
 
-        // Children, Items and Content make the element that they hold a child of their owner.
         internal object Adopt(object item)
         {
             if (item is FrameworkElement element)
@@ -64,10 +61,6 @@ namespace System.Windows
         }
     }
 
-    public enum HorizontalAlignment { Left, Center, Right, Stretch }
-
-    public enum VerticalAlignment { Top, Center, Bottom, Stretch }
-
     public class RoutedEventArgs : EventArgs
     {
         public object OriginalSource { get; protected set; }
@@ -77,11 +70,9 @@ namespace System.Windows
 
     public class StartupEventArgs : EventArgs { }
 
-    public class ApplicationUnhandledExceptionEventArgs : EventArgs
+    public class ApplicationUnhandledExceptionEventArgs(Exception error) : EventArgs
     {
-        public ApplicationUnhandledExceptionEventArgs(Exception error) => ExceptionObject = error;
-
-        public Exception ExceptionObject { get; }
+        public Exception ExceptionObject { get; } = error;
         public bool Handled { get; set; }
     }
 
@@ -98,8 +89,7 @@ namespace System.Windows
 
         public void Start() => Run(() => Startup?.Invoke(this, new StartupEventArgs()));
 
-        // Runs one input: what it throws goes to UnhandledException, and on to the host if left unhandled. Then the
-        // dispatcher's queue runs.
+        // What the input throws goes to UnhandledException, and on if left unhandled.
         public void Run(Action input)
         {
             try
@@ -123,22 +113,21 @@ namespace System.Windows
 
     public class Deployment
     {
-        public static Deployment Current { get; } = new Deployment();
-
-        public Dispatcher Dispatcher { get; } = new Dispatcher();
+        public static Deployment Current { get; } = new();
+        public Dispatcher Dispatcher { get; } = new();
     }
 
     public class Dispatcher
     {
-        readonly Queue<Action> queue = new Queue<Action>();
+        readonly Queue<Action> queue = new();
 
         public void BeginInvoke(Action action) => queue.Enqueue(action);
 
         internal void RunQueue()
         {
-            while (queue.Count > 0)
+            while (queue.TryDequeue(out var action))
             {
-                queue.Dequeue()();
+                action();
             }
         }
     }
@@ -146,8 +135,6 @@ namespace System.Windows
     // Stands for the code that Silverlight's build makes from each XAML file.
     static class Xaml
     {
-        // Reads the embedded XAML file whose x:Class is the target's class into the target, then sets each of its fields
-        // that has an element's name.
         internal static void Load(object target)
         {
             var type = target.GetType();
@@ -155,12 +142,12 @@ namespace System.Windows
             {
                 string text = new StreamReader(type.Assembly.GetManifestResourceStream(resource)).ReadToEnd();
                 string name = (string)XElement.Parse(text).Attribute(XName.Get("Class", "http://schemas.microsoft.com/winfx/2006/xaml"));
-                if (type.FullName == name || type.FullName.EndsWith("." + name))
+                if (("." + type.FullName).EndsWith("." + name))
                 {
                     var context = new XamlSchemaContext();
                     var writer = new XamlObjectWriter(context, new XamlObjectWriterSettings { RootObjectInstance = target });
                     XamlServices.Transform(new XamlXmlReader(new StringReader(text), context), writer);
-                    foreach (var field in type.GetFields(BindingFlags.Instance | BindingFlags.NonPublic | BindingFlags.Public))
+                    foreach (var field in type.GetFields(BindingFlags.Instance | BindingFlags.NonPublic))
                     {
                         object element = (target as FrameworkElement)?.FindName(field.Name);
                         if (element != null)
@@ -176,8 +163,6 @@ namespace System.Windows
 
 namespace System.Windows.Controls
 {
-    using System.Windows.Controls.Primitives;
-
     public class Control : FrameworkElement { }
 
     [ContentProperty("Content")]
@@ -199,12 +184,8 @@ namespace System.Windows.Controls
         protected void InitializeComponent() => Xaml.Load(this);
     }
 
-    public class ElementCollection<T> : Collection<T>
+    public class ElementCollection<T>(FrameworkElement owner) : Collection<T>
     {
-        readonly FrameworkElement owner;
-
-        internal ElementCollection(FrameworkElement owner) => this.owner = owner;
-
         protected override void InsertItem(int index, T item) => base.InsertItem(index, (T)owner.Adopt(item));
     }
 
@@ -221,11 +202,9 @@ namespace System.Windows.Controls
 
     public class Grid : Panel { }
 
-    public enum Orientation { Vertical, Horizontal }
-
     public class StackPanel : Panel
     {
-        public Orientation Orientation { get; set; }
+        public object Orientation { get; set; }
     }
 
     public class ItemsControl : Control
@@ -244,9 +223,9 @@ namespace System.Windows.Controls
         public virtual bool IsSelected { get; set; }
     }
 
-    public class Button : ButtonBase { }
+    public class Button : Primitives.ButtonBase { }
 
-    public class CheckBox : ToggleButton { }
+    public class CheckBox : Primitives.ToggleButton { }
 }
 
 namespace System.Windows.Controls.Primitives
@@ -295,23 +274,19 @@ namespace System.Windows.Media
         public static Color Blue => Color.FromArgb(255, 0, 0, 255);
     }
 
-    // In XAML a brush is written as a colour's name.
     [TypeConverter(typeof(BrushConverter))]
     public class Brush { }
 
-    public class SolidColorBrush : Brush
+    public class SolidColorBrush(Color color) : Brush
     {
-        public SolidColorBrush(Color color) => Color = color;
-
-        public Color Color { get; set; }
+        public Color Color { get; set; } = color;
     }
 
     class BrushConverter : TypeConverter
     {
         public override bool CanConvertFrom(ITypeDescriptorContext context, Type sourceType) => sourceType == typeof(string);
 
-        public override object ConvertFrom(ITypeDescriptorContext context, CultureInfo culture, object value) =>
-            new SolidColorBrush((Color)typeof(Colors).GetProperty((string)value).GetValue(null));
+        public override object ConvertFrom(ITypeDescriptorContext context, CultureInfo culture, object value) => new SolidColorBrush((Color)typeof(Colors).GetProperty((string)value).GetValue(null));
     }
 }
 
@@ -329,10 +304,10 @@ namespace System.Windows.Browser
 {
     public static class HtmlPage
     {
-        public static HtmlWindow Window { get; } = new HtmlWindow();
+        public static HtmlWindow Window { get; } = new();
     }
 
-    // No script engine is rebuilt: Eval writes the script to standard error.
+    // No script engine: Eval writes the script to standard error.
     public class HtmlWindow
     {
         public void Eval(string code) => Console.Error.WriteLine(code);
