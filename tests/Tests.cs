@@ -71,6 +71,6 @@ public class Tests
             Deployment.Current.Dispatcher.BeginInvoke(() => Console.Error.Write("queued first; "));
             throw new InvalidOperationException("Bad \"value\"\r\nhere");
         });
-        Assert.StartsWith("queued first; throw new Error(\"Unhandled Error in Silverlight 2 Application Bad 'value'\\nhere   at ", errors.ToString());
+        Assert.Matches(@"^queued first; throw new Error\(""Unhandled Error in Silverlight 2 Application Bad 'value'\\nhere   at [^\n]*""\);\n$", errors.ToString());
     }
 }

@@ -28,7 +28,7 @@ Partial Public Class App
             Dim errorMsg As String = e.ExceptionObject.Message + e.ExceptionObject.StackTrace
             ' Double quotes would end the JavaScript string literal built below, so they
             ' become single quotes.
-            errorMsg = errorMsg.Replace(""""c, "'"c).Replace(vbCrLf, "\n")
+            errorMsg = errorMsg.Replace(""""c, "'"c).Replace(vbCrLf, vbLf).Replace(vbLf, "\n")
             System.Windows.Browser.HtmlPage.Window.Eval("throw new Error(""Unhandled Error in Silverlight 2 Application " + errorMsg + """);")
         Catch ex As Exception
         End Try

@@ -36,6 +36,6 @@ click btnNo"))
         Dim errors As New StringWriter()
         Console.SetError(errors)
         app.Run(Sub() Throw New InvalidOperationException("Bad ""value""" & vbCrLf & "here"))
-        Assert.StartsWith("throw new Error(""Unhandled Error in Silverlight 2 Application Bad 'value'\nhere   at ", errors.ToString())
+        Assert.Matches("^throw new Error\(""Unhandled Error in Silverlight 2 Application Bad 'value'\\nhere   at [^\n]*""\);\n$", errors.ToString())
     End Sub
 End Class

@@ -53,8 +53,8 @@ namespace SilverlightRoutedEvents
             {
                 string errorMsg = e.ExceptionObject.Message + e.ExceptionObject.StackTrace;
                 // Double quotes become single so the text cannot end the script's string literal;
-                // CRLF becomes an escaped \n so the script stays on one line.
-                errorMsg = errorMsg.Replace('"', '\'').Replace("\r\n", @"\n");
+                // Line breaks become an escaped \n so the script stays on one line.
+                errorMsg = errorMsg.Replace('"', '\'').Replace("\r\n", "\n").Replace("\n", @"\n");
 
                 System.Windows.Browser.HtmlPage.Window.Eval("throw new Error(\"Unhandled Error in Silverlight 2 Application " + errorMsg + "\");");
             }
