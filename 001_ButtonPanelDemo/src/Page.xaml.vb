@@ -14,20 +14,17 @@ Partial Public Class Page
     End Sub
 
     Private Sub OnButtonPreviewPressed(ByVal sender As Object, ByVal e As RoutedEventArgs)
-        Dim be As RadRoutedEventArgs = TryCast(e, RadRoutedEventArgs)
-        Debug.WriteLine("Handler added on-the-fly: " & (TryCast((be.OriginalSource), MyControls.MyButton)).Content)
+        Debug.WriteLine("Handler added on-the-fly: " & TryCast(e.OriginalSource, MyControls.MyButton).Content)
         ' Removing itself here means only the first press is traced by this handler.
         Me.RemoveHandler(MyControls.MyButton.PreviewPressedEvent, New RoutedEventHandler(AddressOf OnButtonPreviewPressed))
     End Sub
 
     Private Shared Sub OnButtonPressed(ByVal sender As Object, ByVal e As RoutedEventArgs)
-        Dim be As RadRoutedEventArgs = TryCast(e, RadRoutedEventArgs)
-        Debug.WriteLine("Class Event Handler: " & (TryCast((be.OriginalSource), MyControls.MyButton)).Content)
+        Debug.WriteLine("Class Event Handler: " & TryCast(e.OriginalSource, MyControls.MyButton).Content)
     End Sub
 
     Private Sub MyButton_PreviewPressed(ByVal sender As Object, ByVal e As RoutedEventArgs)
-        Dim be As RadRoutedEventArgs = TryCast(e, RadRoutedEventArgs)
-        Debug.WriteLine("Handler added in XAML: " & (TryCast((be.OriginalSource), MyControls.MyButton)).Content)
+        Debug.WriteLine("Handler added in XAML: " & TryCast(e.OriginalSource, MyControls.MyButton).Content)
     End Sub
 
     ''' <summary>
