@@ -8,8 +8,8 @@ Partial Public Class Page
     Inherits UserControl
     Public Sub New()
         InitializeComponent()
-        ' Registered on the page, so presses bubbling up from any of the three buttons reach
-        ' it.
+        ' Registered on the page, so presses tunnelling down to any of the three buttons reach
+        ' it first.
         Me.AddHandler(MyControls.MyButton.PreviewPressedEvent, New RoutedEventHandler(AddressOf OnButtonPreviewPressed))
     End Sub
 
