@@ -54,7 +54,7 @@ namespace SilverlightRoutedEvents
             RadRoutedEventArgs args = e as RadRoutedEventArgs;
             FrameworkElement source = args.Source as FrameworkElement;
 
-            Color color = (Color)(source as RadComboBoxItem).Tag;
+            Color color = (Color)source.Tag;
             (sender as StackPanel).Background = new SolidColorBrush(color);
         }
 
