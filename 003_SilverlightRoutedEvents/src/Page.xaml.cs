@@ -69,7 +69,7 @@ namespace SilverlightRoutedEvents
             EventLog.Items.Add(new ListBoxItem() { Content = eventDescription });
         }
 
-        private void StackPanel_MouseLeftButtonDown(object sender, MouseButtonEventArgs e)
+        private void InnerLeftButtonDown(object sender, MouseButtonEventArgs e)
         {
             EventLog.Items.Add(new ListBoxItem() { Content = "Inner" });
             (sender as StackPanel).Background = new SolidColorBrush(Color.FromArgb(50, 0, 0, 255));
